@@ -43,17 +43,16 @@ Public Class AssemblyToolsRegInfo
     End Property
 
     Public Sub Register() Implements InventorRegistration.IAddInRegistrationInfo.Register
-        ' Any exception is swallowed, so a failure to register AssemblyTools.dll never reaches the
-        ' caller.
         Try
             ' Register .Net assemblies
             Utils.RegisterDotNetAssemblies(System.IO.Path.GetDirectoryName(ExecutablePath), m_DotNetAssemblies, True, True)
         Catch
+            Throw
         End Try
     End Sub
 
     Public Sub Unregister() Implements InventorRegistration.IAddInRegistrationInfo.Unregister
-        ' As in Register, failures are ignored.
+        ' Failures are ignored.
         Try
             ' Unregister .Net assemblies
             Utils.RegisterDotNetAssemblies(System.IO.Path.GetDirectoryName(ExecutablePath), m_DotNetAssemblies, False, True)
@@ -69,13 +68,12 @@ Module Registration
     ''' </summary>
     <STAThread()> _
     Public Function Main(ByVal CmdArgs() As String) As Integer
-        ' Errors are swallowed and no value is returned, so the exit code is always 0, even when
-        ' registration fails.
         Try
             'Register the add-in.
             Utils.DoAddInRegistration(CmdArgs, New AssemblyToolsRegInfo)
 
         Catch
+            Return 1
         End Try
     End Function
 End Module

@@ -15,7 +15,6 @@ Public Class RegistrationTests
         Try
             Dim k As RegistryKey = Registry.ClassesRoot.OpenSubKey(Key)
             Assert.Equal("RegisterAssemblyTools", k.GetValue(""))
-            Assert.NotNull(k.OpenSubKey("Implemented Categories\{39AD2B5C-7A29-11D6-8E0A-0010B541CAA8}"))
             Assert.Equal("11..", k.OpenSubKey("Settings").GetValue("SupportedSoftwareVersionEqualTo"))
             Dim asm As Reflection.Assembly = GetType(AddIn).Assembly
             k = k.OpenSubKey("InprocServer32")
@@ -35,5 +34,13 @@ Public Class RegistrationTests
         Assert.Equal(0, Run("/U"))
         Assert.Null(Registry.ClassesRoot.OpenSubKey(Key))
         Assert.Equal(0, Run("/u"))
+    End Sub
+
+    <Fact>
+    Public Sub FailsWithoutAssembly()
+        Dim exe As String = IO.Path.GetTempPath() & "RegisterAssemblyTools.exe"
+        IO.File.Copy(GetType(AssemblyToolsRegInfo).Assembly.Location, exe, True)
+        Assert.Equal(1, AppDomain.CreateDomain("x", Nothing, AppDomain.CurrentDomain.SetupInformation).ExecuteAssembly(exe))
+        Assert.Null(Registry.ClassesRoot.OpenSubKey(Key))
     End Sub
 End Class

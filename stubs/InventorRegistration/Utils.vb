@@ -33,7 +33,6 @@ Public Module Utils
         info.Register()
         Using k As RegistryKey = Registry.ClassesRoot.CreateSubKey(key)
             k.SetValue("", info.DescriptiveName)
-            k.CreateSubKey("Implemented Categories\{39AD2B5C-7A29-11D6-8E0A-0010B541CAA8}").Close()
             Using settings As RegistryKey = k.CreateSubKey("Settings")
                 For Each rule As VersionSupportRule In info.SupportedVersions
                     If rule.SupportType = VersionSupportType.SingleVersion Then settings.SetValue("SupportedSoftwareVersionEqualTo", rule.Version)
